@@ -77,9 +77,10 @@ Public Class Form1
                 isFrozen = False
             End If
         Else
-            ' The frozen bitmap is released when unfreezing, and live capture resumes on the next
-            ' tick.
+            ' The frozen bitmap is released when unfreezing; a copy of it stays shown until live
+            ' capture replaces it on the next tick with the cursor outside the window.
             If Not Me.frozenImage Is Nothing Then
+                Me.BackgroundImage = New Bitmap(Me.frozenImage)
                 Me.frozenImage.Dispose()
                 Me.frozenImage = Nothing
             End If
@@ -110,6 +111,8 @@ Public Class Form1
         ' does cursor rectangle contain cursor location
         If Me.RectangleToScreen(Me.ClientRectangle).Contains(cursorPos) Then
             ' cursror in form, do not magnify
+            g.Dispose()
+            tempImage.Dispose()
             Return
         End If
 
@@ -124,13 +127,17 @@ Public Class Form1
             m.InterpolationMode = Drawing2D.InterpolationMode.HighQualityBicubic
 
             m.DrawImage(tempImage, New Rectangle(0, 0, Me.Width, Me.Height), New Rectangle(0, 0, newWidth, newHeight), GraphicsUnit.Pixel)
+            ' The frame it replaces is released.
+            Dim previousImage As Image = Me.BackgroundImage
             Me.BackgroundImage = magnifiedImage
-            g.Dispose()
+            If previousImage IsNot Nothing Then previousImage.Dispose()
             m.Dispose()
-            tempImage.Dispose()
 
         Catch ex As Exception
 
+        Finally
+            g.Dispose()
+            tempImage.Dispose()
         End Try
 
     End Sub

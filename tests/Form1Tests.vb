@@ -81,6 +81,10 @@ Public Class Form1Tests
         Assert.Equal(magnifier.Size, magnifier.BackgroundImage.Size)
         Assert.Equal(Color.Red.ToArgb(), CentreOfView(magnifier))
 
+        Dim replaced = magnifier.BackgroundImage
+        Pump(300)
+        Assert.Throws(Of ArgumentException)(Function() replaced.Width)
+
         Dim view = magnifier.BackgroundImage
         Cursor.Position = OverWindow(magnifier)
         Pump(400)
@@ -99,15 +103,19 @@ Public Class Form1Tests
         Assert.EndsWith("Frozen (ALT-X)", magnifier.Text)
         Assert.Equal(Color.Red.ToArgb(), CentreOfView(magnifier))
 
-        magnifier.Press(Keys.Alt Or Keys.X)
-        Pump(400)
-        Assert.EndsWith("Free (ALT-X)", magnifier.Text)
-        Assert.Equal(Color.Blue.ToArgb(), CentreOfView(magnifier))
-
         Cursor.Position = OverWindow(magnifier)
         magnifier.Press(Keys.Alt Or Keys.X)
         Pump(400)
         Assert.EndsWith("Free (ALT-X)", magnifier.Text)
+        Assert.Equal(Color.Red.ToArgb(), CentreOfView(magnifier))
+
+        magnifier.Press(Keys.Alt Or Keys.X)
+        Pump(400)
+        Assert.EndsWith("Free (ALT-X)", magnifier.Text)
+
+        Cursor.Position = BlueSpot
+        Pump(400)
+        Assert.Equal(Color.Blue.ToArgb(), CentreOfView(magnifier))
     End Sub
 
     <Fact>
